@@ -1,0 +1,11 @@
+using System.CodeDom.Compiler;
+using System.ComponentModel;
+using Microsoft.VisualBasic.ApplicationServices;
+
+namespace TechnicalSupport.UI.My {
+    [EditorBrowsable(EditorBrowsableState.Never)]
+    [GeneratedCode("MyTemplate", "8.0.0.0")]
+    internal class MyApplication : ApplicationBase {
+        public MyApplication() { }
+    }
+}
