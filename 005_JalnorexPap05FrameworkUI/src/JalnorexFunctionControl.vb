@@ -1,6 +1,6 @@
 Imports System.ComponentModel
-Imports Framework.Library
-Imports Framework.UI.ServiceGateway
+Imports Jalnorex.Pap05.Framework.Library
+Imports Jalnorex.Pap05.Framework.UI.ServiceGateway
 
 Partial Public Class JalnorexFunctionControl
     '   'MSW0005-0321 コマンドキーのShift化 2010/9

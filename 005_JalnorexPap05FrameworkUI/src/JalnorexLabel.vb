@@ -1,0 +1,6 @@
+''' <summary>
+''' 共通ラベル
+''' </summary>
+Public Class JalnorexLabel
+    Inherits Infragistics.Win.Misc.UltraLabel
+End Class
