@@ -3,6 +3,7 @@
 # and the examples under Mono.
 #   ./project.sh test                         install, build, run every test
 #   ./project.sh report "<error>" "<office>"  example: the error-log support report (part 001)
+#   ./project.sh ui                           example: the function-key bar and the login-group dialog (part 005)
 set -euo pipefail
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
@@ -14,6 +15,9 @@ install() {
   local need=()
   command -v mono >/dev/null || need+=(mono-devel)
   command -v Xvfb >/dev/null || need+=(xvfb)
+  command -v xdotool >/dev/null || need+=(xdotool)
+  [ -e /usr/include/X11/Xlib.h ] || need+=(libx11-dev)
+  command -v gcc >/dev/null || need+=(gcc)
   [ -e /usr/lib/libgdiplus.so ] || [ -e /usr/lib/libgdiplus.so.0 ] || need+=(libgdiplus)
   if [ ${#need[@]} -gt 0 ]; then
     local sudo=; [ "$(id -u)" = 0 ] || sudo=sudo
@@ -24,16 +28,30 @@ install() {
 
 build() {
   install
+  gcc -shared -fPIC -O2 -o stubs/user32/libuser32.so stubs/user32/user32.c -lX11
   dotnet build Project.sln -c $CONF -nologo -v q -clp:ErrorsOnly
 }
 
 out() { echo "$ROOT/$1/bin/$CONF/net48/$2"; }
 
+# Windows need a display: start Xvfb where none is set.
+display() {
+  if [ -z "${DISPLAY:-}" ]; then
+    local n=$((90 + RANDOM % 100))
+    Xvfb :$n -screen 0 1024x768x24 -nolisten tcp >/dev/null 2>&1 &
+    XVFB=$!
+    trap 'kill $XVFB 2>/dev/null' EXIT
+    export DISPLAY=:$n
+    sleep 1
+  fi
+}
+
 run_tests() {
+  display
   local rc=0
   for t in tests/*/; do
     t=${t%/}; t=${t#tests/}
-    mono "$RUNNER" "$(out tests/$t $t.dll)" -nologo -noshadow || rc=1
+    mono "$RUNNER" "$(out tests/$t $t.dll)" -nologo -noshadow -parallel none || rc=1
   done
   return $rc
 }
@@ -41,5 +59,17 @@ run_tests() {
 case "${1:-test}" in
   test) build; run_tests ;;
   report) shift; build >/dev/null; mono "$(out examples/ErrorLogReport ErrorLogReport.exe)" "$@" ;;
-  *) echo "usage: $0 test|report" >&2; exit 2 ;;
+  ui) build >/dev/null
+    if [ -n "${DISPLAY:-}" ]; then exec mono "$(out examples/FunctionKeyDemo FunctionKeyDemo.exe)"; fi
+    # No display: run it under Xvfb and press its keys with xdotool.
+    display
+    mono "$(out examples/FunctionKeyDemo FunctionKeyDemo.exe)" &
+    app=$!
+    sleep 4
+    for k in F2 shift+F2 F5 space F12; do
+      xdotool windowfocus --sync "$(xdotool search --onlyvisible --name . | tail -1)" 2>/dev/null || true
+      xdotool key $k; sleep 1.5
+    done
+    wait $app ;;
+  *) echo "usage: $0 test|report|ui" >&2; exit 2 ;;
 esac
