@@ -3,6 +3,7 @@
 # and the examples under Mono.
 #   ./project.sh test                         install, build, run every test
 #   ./project.sh report "<error>" "<office>"  example: the error-log support report (part 001)
+#   ./project.sh attest <member ID> <password>   example: the attestation client against its stand-in (part 005)
 #   ./project.sh ui                           example: the function-key bar and the login-group dialog (part 005)
 set -euo pipefail
 cd "$(dirname "$0")"
@@ -59,6 +60,13 @@ run_tests() {
 case "${1:-test}" in
   test) build; run_tests ;;
   report) shift; build >/dev/null; mono "$(out examples/ErrorLogReport ErrorLogReport.exe)" "$@" ;;
+  attest) shift; build >/dev/null
+    port=$(python3 -c 'import socket; s=socket.socket(); s.bind(("127.0.0.1", 0)); print(s.getsockname()[1])')
+    mono "$(out stubs/AttestationService AttestationService.exe)" "$port" &
+    svc=$!
+    trap 'kill $svc 2>/dev/null' EXIT
+    sleep 1
+    mono "$(out examples/AttestationDemo AttestationDemo.exe)" "http://127.0.0.1:$port/webservice/login/attestation.asmx" "$@" ;;
   ui) build >/dev/null
     if [ -n "${DISPLAY:-}" ]; then exec mono "$(out examples/FunctionKeyDemo FunctionKeyDemo.exe)"; fi
     # No display: run it under Xvfb and press its keys with xdotool.
@@ -71,5 +79,5 @@ case "${1:-test}" in
       xdotool key $k; sleep 1.5
     done
     wait $app ;;
-  *) echo "usage: $0 test|report|ui" >&2; exit 2 ;;
+  *) echo "usage: $0 test|report|attest|ui" >&2; exit 2 ;;
 esac
