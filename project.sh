@@ -19,6 +19,7 @@ install() {
   command -v xdotool >/dev/null || need+=(xdotool)
   [ -e /usr/include/X11/Xlib.h ] || need+=(libx11-dev)
   command -v gcc >/dev/null || need+=(gcc)
+  ldconfig -p | grep -q 'libsqlite3.so.0 ' || need+=(libsqlite3-0)
   [ -e /usr/lib/libgdiplus.so ] || [ -e /usr/lib/libgdiplus.so.0 ] || need+=(libgdiplus)
   if [ ${#need[@]} -gt 0 ]; then
     local sudo=; [ "$(id -u)" = 0 ] || sudo=sudo
@@ -41,14 +42,29 @@ display() {
     local n=$((90 + RANDOM % 100))
     Xvfb :$n -screen 0 1024x768x24 -nolisten tcp >/dev/null 2>&1 &
     XVFB=$!
-    trap 'kill $XVFB 2>/dev/null' EXIT
+    trap 'kill $XVFB ${SQLPID:-} 2>/dev/null' EXIT
     export DISPLAY=:$n
     sleep 1
   fi
 }
 
+free_port() { python3 -c 'import socket; s=socket.socket(); s.bind(("127.0.0.1", 0)); print(s.getsockname()[1])'; }
+
+# The SQL Server stand-in on a free port with a fresh data folder; SQLSERVER_STANDIN names it
+# ("127.0.0.1,<port>") for the programs and tests that connect to it.
+start_sqlserver() {
+  local port; port=$(free_port)
+  rm -rf "$ROOT/.data/sqlserver"
+  mono "$(out stubs/SqlServer SqlServerStandIn.exe)" "$port" "$ROOT/.data/sqlserver" >/dev/null &
+  SQLPID=$!
+  trap 'kill $SQLPID ${XVFB:-} 2>/dev/null' EXIT
+  export SQLSERVER_STANDIN="127.0.0.1,$port"
+  sleep 1
+}
+
 run_tests() {
   display
+  start_sqlserver
   local rc=0
   for t in tests/*/; do
     t=${t%/}; t=${t#tests/}
@@ -61,7 +77,7 @@ case "${1:-test}" in
   test) build; run_tests ;;
   report) shift; build >/dev/null; mono "$(out examples/ErrorLogReport ErrorLogReport.exe)" "$@" ;;
   attest) shift; build >/dev/null
-    port=$(python3 -c 'import socket; s=socket.socket(); s.bind(("127.0.0.1", 0)); print(s.getsockname()[1])')
+    port=$(free_port)
     mono "$(out stubs/AttestationService AttestationService.exe)" "$port" &
     svc=$!
     trap 'kill $svc 2>/dev/null' EXIT
