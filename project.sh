@@ -4,6 +4,7 @@
 #   ./project.sh test                         install, build, run every test
 #   ./project.sh report "<error>" "<office>"  example: the error-log support report (part 001)
 #   ./project.sh attest <member ID> <password>   example: the attestation client against its stand-in (part 005)
+#   ./project.sh login <user ID> <password> <terminal>  example: the login logic on the SQL Server stand-in (part 004)
 #   ./project.sh ui                           example: the function-key bar and the login-group dialog (part 005)
 set -euo pipefail
 cd "$(dirname "$0")"
@@ -68,7 +69,7 @@ run_tests() {
   local rc=0
   for t in tests/*/; do
     t=${t%/}; t=${t#tests/}
-    mono "$RUNNER" "$(out tests/$t $t.dll)" -nologo -noshadow -parallel none || rc=1
+    timeout 900 mono "$RUNNER" "$(out tests/$t $t.dll)" -nologo -noshadow -parallel none || rc=1
   done
   return $rc
 }
@@ -83,6 +84,8 @@ case "${1:-test}" in
     trap 'kill $svc 2>/dev/null' EXIT
     sleep 1
     mono "$(out examples/AttestationDemo AttestationDemo.exe)" "http://127.0.0.1:$port/webservice/login/attestation.asmx" "$@" ;;
+  login) shift; build >/dev/null; start_sqlserver
+    mono "$(out examples/LoginDemo LoginDemo.exe)" "$@" ;;
   ui) build >/dev/null
     if [ -n "${DISPLAY:-}" ]; then exec mono "$(out examples/FunctionKeyDemo FunctionKeyDemo.exe)"; fi
     # No display: run it under Xvfb and press its keys with xdotool.
@@ -95,5 +98,5 @@ case "${1:-test}" in
       xdotool key $k; sleep 1.5
     done
     wait $app ;;
-  *) echo "usage: $0 test|report|attest|ui" >&2; exit 2 ;;
+  *) echo "usage: $0 test|report|attest|login|ui" >&2; exit 2 ;;
 esac

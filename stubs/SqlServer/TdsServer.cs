@@ -375,15 +375,18 @@ namespace SqlServerStandIn
             return true;
         }
 
-        /// <summary>Splits at semicolons outside quotes and brackets; drops empty statements.</summary>
+        /// <summary>Splits at semicolons outside quotes, brackets and -- comments; drops empty statements.</summary>
         private static List<string> Split(string text)
         {
             var list = new List<string>();
             var current = new StringBuilder();
             char quote = '\0';
-            foreach (char c in text)
+            for (int i = 0; i < text.Length; i++)
             {
-                if (quote != '\0') { if (c == quote) quote = '\0'; }
+                char c = text[i];
+                if (quote == '\n') { if (c == '\n') quote = '\0'; }
+                else if (quote != '\0') { if (c == quote) quote = '\0'; }
+                else if (c == '-' && i + 1 < text.Length && text[i + 1] == '-') quote = '\n';
                 else if (c == '\'' || c == '"') quote = c;
                 else if (c == '[') quote = ']';
                 else if (c == ';') { Add(list, current); continue; }

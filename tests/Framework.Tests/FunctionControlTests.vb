@@ -38,7 +38,7 @@ Public Class FunctionControlTests
         bar.SF5Enabled = False
         form.Show()
         form.Activate()
-        XDo("windowfocus --sync " & form.Handle.ToInt64())
+        XDo("windowfocus " & form.Handle.ToInt64())
         Pump()
     End Sub
 

@@ -27,7 +27,7 @@ Public Module UiHelper
 
     Public Sub XDo(ByVal args As String)
         Using p = Process.Start(New ProcessStartInfo("xdotool", args) With {.UseShellExecute = False})
-            p.WaitForExit()
+            If Not p.WaitForExit(5000) Then p.Kill()
         End Using
     End Sub
 

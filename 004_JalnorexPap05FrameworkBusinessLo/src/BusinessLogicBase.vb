@@ -1,0 +1,5 @@
+''' <summary>
+''' 業務ロジックの基底クラス
+''' </summary>
+Public MustInherit Class BusinessLogicBase
+End Class
