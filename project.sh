@@ -32,7 +32,7 @@ install() {
 build() {
   install
   gcc -shared -fPIC -O2 -o stubs/user32/libuser32.so stubs/user32/user32.c -lX11
-  dotnet build Project.sln -c $CONF -nologo -v q -clp:ErrorsOnly
+  dotnet build Project.slnx -c $CONF -nologo -v q -clp:ErrorsOnly
 }
 
 out() { echo "$ROOT/$1/bin/$CONF/net48/$2"; }
