@@ -215,7 +215,7 @@ namespace SqlServerStandIn
                     case Kind.DateTime: reply.Byte(0x6F); reply.Byte(8); break;
                     case Kind.Decimal: reply.Byte(0x6A); reply.Byte(17); reply.Byte(38); reply.Byte((byte)scales[i]); break;
                     case Kind.Float: reply.Byte(0x6D); reply.Byte(8); break;
-                    default: reply.Byte(0xE7); reply.UShort(plp[i] ? 0xFFFF : 8000); reply.Bytes(Session.CollationBytes); break;
+                    default: reply.Byte(0xE7); reply.UShort(plp[i] ? 0xFFFF : 8000); reply.Bytes(Session.Collation); break;
                 }
                 reply.BVarChar(reader.GetName(i));
             }

@@ -78,8 +78,8 @@ namespace SqlServerStandIn
         const byte SqlBatch = 0x01, Rpc = 0x03, Reply = 0x04, Attention = 0x06, TransactionManager = 0x0E, Login7 = 0x10, PreLogin = 0x12;
         const ushort DoneMore = 0x0001, DoneError = 0x0002, DoneCount = 0x0010, DoneAttention = 0x0020;
         // Japanese_CI_AS: LCID 0x0411, ignore case; varchar travels as code page 932.
-        static readonly byte[] Collation = { 0x11, 0x04, 0xD0, 0x00, 0x00 };
-        static readonly Encoding VarcharEncoding = Encoding.GetEncoding(932);
+        internal static readonly byte[] Collation = { 0x11, 0x04, 0xD0, 0x00, 0x00 };
+        internal static readonly Encoding Varchar = Encoding.GetEncoding(932);
 
         private readonly TcpClient client;
         private readonly NetworkStream stream;
@@ -402,7 +402,5 @@ namespace SqlServerStandIn
             current.Clear();
         }
 
-        internal static Encoding Varchar { get { return VarcharEncoding; } }
-        internal static byte[] CollationBytes { get { return Collation; } }
     }
 }

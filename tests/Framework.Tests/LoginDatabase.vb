@@ -1,6 +1,7 @@
 Imports System.IO
 Imports Jalnorex.Pap05.Framework.BusinessLogic
 Imports Jalnorex.Pap05.Framework.Data
+Imports Jalnorex.Pap05.Framework.DataAccess
 Imports Microsoft.Win32
 
 ''' <summary>
@@ -39,22 +40,14 @@ Public Class LoginDatabase
 
     ''' <summary>Runs SQL with parameters given as name, value pairs.</summary>
     Public Function Run(ByVal sql As String, ParamArray ByVal parameters() As Object) As Integer
-        Using conn = Open(), command As New SqlCommand(sql, conn)
-            For i = 0 To parameters.Length - 1 Step 2
-                command.Parameters.AddWithValue(CStr(parameters(i)), parameters(i + 1))
-            Next
-            Return command.ExecuteNonQuery()
+        Using conn = Open()
+            Return DacBase.Execute(sql, conn, Nothing, 0, parameters)
         End Using
     End Function
 
     Public Function Rows(ByVal sql As String, ParamArray ByVal parameters() As Object) As DataRow()
-        Using conn = Open(), command As New SqlCommand(sql, conn)
-            For i = 0 To parameters.Length - 1 Step 2
-                command.Parameters.AddWithValue(CStr(parameters(i)), parameters(i + 1))
-            Next
-            Dim table As New DataTable
-            table.Load(command.ExecuteReader())
-            Return table.Select()
+        Using conn = Open()
+            Return DacBase.Fill(sql, "Rows", conn, Nothing, 0, parameters).Tables(0).Select()
         End Using
     End Function
 
