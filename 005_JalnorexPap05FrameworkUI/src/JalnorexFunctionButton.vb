@@ -142,6 +142,8 @@ Public Class JalnorexFunctionButton
 		End If
 
 		e.Graphics.DrawString(m_ButtonText, btn_obj.Font, brush, string_rectangle, sf)
+		brush.Dispose()
+		sf.Dispose()
 	End Sub
 
 	''' <summary>コントロールリサイズイベントハンドラ</summary>

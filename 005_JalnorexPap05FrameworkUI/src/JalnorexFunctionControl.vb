@@ -1154,10 +1154,9 @@ DefaultValue(True)> _
         End Select
 
         '右Ctrlキーで動作
-        If e.Shift = False AndAlso e.Alt = False AndAlso (Me.GetKeyState(&HA3) And &H80) <> 0 AndAlso FwkEPapInputControlData.Instance.CanUseRightControlKeyReplace() Then
-            ' The test above checks whether right Ctrl is held, not what e.KeyCode is. Any key
-            ' pressed while right Ctrl is down, without Shift or Alt, also sends F10. An F-key
-            ' pressed that way raises its own event first and then F10. Shift is false here, so
+        If e.KeyCode = Keys.ControlKey AndAlso e.Shift = False AndAlso e.Alt = False AndAlso (Me.GetKeyState(&HA3) And &H80) <> 0 AndAlso FwkEPapInputControlData.Instance.CanUseRightControlKeyReplace() Then
+            ' Only the press of the right Ctrl key itself sends F10; another key pressed while
+            ' right Ctrl is down, such as a copy shortcut, is left alone. Shift is false here, so
             ' this always takes the unshifted F10 path and is still subject to m_F10Enabled and
             ' CanUseRightControlKeyReplace.
             SendFunctionKey(Keys.F10)

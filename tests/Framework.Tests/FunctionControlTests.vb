@@ -131,17 +131,18 @@ Public Class FunctionControlTests
     End Sub
 
     <Fact>
-    Public Sub RightCtrl_SendsF10_WithAnyKey_OnlyWhenTheSettingAllowsIt()
+    Public Sub RightCtrlKeyItself_SendsF10_OnlyWhenTheSettingAllowsIt_AndKeysHeldWithItDoNot()
         XDo("keydown Control_R")
-        form.Press(Keys.Control Or Keys.A)
+        form.Press(Keys.Control Or Keys.ControlKey)
         Assert.Empty(events)
 
         SetRightControl(1)
-        form.Press(Keys.Control Or Keys.A)
+        form.Press(Keys.Control Or Keys.ControlKey)
+        form.Press(Keys.Control Or Keys.C)     ' a copy shortcut under right Ctrl
         form.Press(Keys.Control Or Keys.F2)
         XDo("keyup Control_R")
-        form.Press(Keys.Control Or Keys.A)
-        Assert.Equal({"F10", "F2", "F10"}, events)
+        form.Press(Keys.Control Or Keys.ControlKey)    ' left Ctrl
+        Assert.Equal({"F10", "F2"}, events)
     End Sub
 
 End Class
