@@ -1,6 +1,5 @@
 using Jalnorex.Pap05.Framework.Report.Engine;
 using Microsoft.VisualBasic;
-using System.Runtime.CompilerServices;
 
 namespace TechnicalSupport.UI
 {
@@ -17,9 +16,9 @@ namespace TechnicalSupport.UI
 			Report.LayerSet("B,C");
 
 			// エラーログ書き出し
-			Report.Text("ErrLog", RuntimeHelpers.GetObjectValue(info.Data.Tables["ErrorData"].Rows[0]["ErrorLog"]));
+			Report.Text("ErrLog", info.Data.Tables["ErrorData"].Rows[0]["ErrorLog"]);
 			//Zimusyo
-            Report.Text("Zimusyo", RuntimeHelpers.GetObjectValue(info.Data.Tables["ErrorData"].Rows[0]["Zimusyo"]));
+            Report.Text("Zimusyo", info.Data.Tables["ErrorData"].Rows[0]["Zimusyo"]);
             // Date is taken at print time, formatted as year年month月day日, e.g. 2024年03月05日.
             Report.Text("Hiduke", Strings.Format(DateAndTime.Now, "yyyy年MM月dd日"));
 			Report.FormClose();
