@@ -19,7 +19,7 @@ Namespace Library.Strings
         ''' <summary>数値にする(Null、数値でないものは0)</summary>
         Public Shared Function NInt(ByVal value As Object) As Integer
             Dim text As String = NStr(value)
-            If value IsNot Nothing AndAlso TypeOf value Is Boolean Then
+            If TypeOf value Is Boolean Then
                 Return If(CBool(value), 1, 0)
             End If
             Dim result As Integer
